@@ -28,4 +28,44 @@ Partial Public NotInheritable Class LocalizationState
 
 #End Region
 
+#Region " Functions "
+
+    ''' <summary>
+    ''' Reads the language file named after the UI culture beside the program, for example
+    ''' de-DE.xml, whose entries read &lt;text key="keyword"&gt;translation&lt;/text&gt;. Without one, or
+    ''' with one that can't be read, the texts stay as they are; nothing here throws.
+    ''' </summary>
+    Friend Shared Sub InitializeSettings()
+        XmlSettings = Nothing
+        Try
+            Dim languageFile As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, CurrentUICulture.Name & ".xml")
+            If File.Exists(languageFile) Then
+                SettingsReader = New StreamReader(languageFile)
+                XmlSettings = XElement.Load(SettingsReader)
+            End If
+        Catch ex As Exception
+            XmlSettings = Nothing
+        Finally
+            If SettingsReader IsNot Nothing Then SettingsReader.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Replaces each keyword of the language file that stands in the text by its translation.
+    ''' </summary>
+    Public Shared Function ak(ByVal text As String) As String
+        If XmlSettings IsNot Nothing Then
+            For Each entry As XElement In From element In XmlSettings.Elements() Where element.@key <> String.Empty
+                text = text.Replace(entry.@key, entry.Value)
+            Next
+        End If
+        Return text
+    End Function
+
+    Public Shared Function ak(ByVal text As String, ByVal args As Object()) As String
+        Return String.Format(ak(text), args)
+    End Function
+
+#End Region
+
 End Class

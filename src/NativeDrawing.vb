@@ -36,4 +36,40 @@ Public NotInheritable Class NativeDrawing
 
 #End Region
 
+#Region " Functions "
+
+    ''' <summary>
+    ''' The name of the store's Task property that the list is sorted by.
+    ''' </summary>
+    Public Shared Function am(ByVal field As SortField) As String
+        Select Case field
+            Case SortField.Status
+                Return "Complete"
+            Case SortField.Priority
+                Return "Importance"
+            Case SortField.Subject
+                Return "Subject"
+            Case SortField.StartDate
+                Return "StartDate"
+            Case Else
+                Return "DueDate"
+        End Select
+    End Function
+
+    ''' <summary>
+    ''' The image of that name from the program's resources, or Nothing where there is none.
+    ''' </summary>
+    Public Shared Function am(ByVal name As String) As Image
+        Return TryCast(AppResources.GetResourceManager().GetObject(name, AppResources.GetCulture()), Image)
+    End Function
+
+    ''' <summary>
+    ''' Brings a rebuilt list back to its first item.
+    ''' </summary>
+    Public Shared Sub am(ByVal list As StedySoft.SenseSDK.SenseListControl)
+        list.TopIndex = 0
+    End Sub
+
+#End Region
+
 End Class

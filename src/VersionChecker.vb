@@ -71,4 +71,25 @@ Public NotInheritable Class VersionChecker
 
 #End Region
 
+#Region " Functions "
+
+    Public Shared Function ac() As Boolean
+        Return _found
+    End Function
+
+    Public Shared Function ae() As Boolean
+        Return _fileExists
+    End Function
+
+    ''' <summary>
+    ''' Starts the optional file where it exists.
+    ''' </summary>
+    Public Shared Sub af()
+        If _fileExists Then
+            Process.Start("")
+        End If
+    End Sub
+
+#End Region
+
 End Class
