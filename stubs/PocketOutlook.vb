@@ -114,7 +114,10 @@ Namespace Microsoft.WindowsMobile.PocketOutlook
         Public Function Sort(ByVal propertyName As String, ByVal descending As Boolean) As Boolean
             Dim sortProperty = GetType(Task).GetProperty(propertyName)
             If sortProperty Is Nothing Then Return False
-            Dim key As Func(Of Task, Object) = Function(t) If(Date.MinValue.Equals(sortProperty.GetValue(t, Nothing)), Date.MaxValue, sortProperty.GetValue(t, Nothing))
+            Dim key As Func(Of Task, Object) = Function(t)
+                                                   Dim value As Object = sortProperty.GetValue(t, Nothing)
+                                                   Return If(Date.MinValue.Equals(value), Date.MaxValue, value)
+                                               End Function
             Dim ordered As List(Of Task) = If(descending, Tasks.OrderByDescending(key), Tasks.OrderBy(key)).ToList()
             Tasks.Clear()
             Tasks.AddRange(ordered)
@@ -163,14 +166,14 @@ Namespace Microsoft.WindowsMobile.PocketOutlook
             Me.Session = session
             ItemId = New ItemId(XmlConvert.ToInt32(element.@Id))
             Subject = If(element.@Subject, String.Empty)
-            _complete = element.@Complete IsNot Nothing AndAlso XmlConvert.ToBoolean(element.@Complete)
+            _complete = ReadFlag(element.@Complete)
             DateCompleted = ReadDate(element.@DateCompleted)
             DueDate = ReadDate(element.@DueDate)
             StartDate = ReadDate(element.@StartDate)
             If element.@Importance IsNot Nothing Then Importance = CType([Enum].Parse(GetType(Importance), element.@Importance), Importance)
             Categories = If(element.@Categories, String.Empty)
-            ReminderSet = element.@ReminderSet IsNot Nothing AndAlso XmlConvert.ToBoolean(element.@ReminderSet)
-            IsRecurring = element.@IsRecurring IsNot Nothing AndAlso XmlConvert.ToBoolean(element.@IsRecurring)
+            ReminderSet = ReadFlag(element.@ReminderSet)
+            IsRecurring = ReadFlag(element.@IsRecurring)
         End Sub
 
         ''' <summary>
@@ -205,6 +208,10 @@ Namespace Microsoft.WindowsMobile.PocketOutlook
         Private Shared Function ReadDate(ByVal text As String) As Date
             If text Is Nothing Then Return Date.MinValue
             Return XmlConvert.ToDateTime(text, XmlDateTimeSerializationMode.Unspecified)
+        End Function
+
+        Private Shared Function ReadFlag(ByVal text As String) As Boolean
+            Return text IsNot Nothing AndAlso XmlConvert.ToBoolean(text)
         End Function
 
         Private Shared Function WriteDate(ByVal value As Date) As String

@@ -105,15 +105,17 @@ Namespace StedySoft.SenseSDK
         End Sub
 
         ''' <summary>
-        ''' Numbers the checkbox items by their place and fits the scroll bar to the list.
+        ''' Numbers the checkbox items by their place and fits the scroll bar to the list; between
+        ''' BeginUpdate and EndUpdate that waits for EndUpdate.
         ''' </summary>
         Private Sub ItemsChanged()
+            If _updating > 0 Then Return
             For index As Integer = 0 To _items.Count - 1
                 Dim checkbox = TryCast(_items(index), SensePanelCheckboxItem)
                 If checkbox IsNot Nothing Then checkbox.Index = index
             Next
             _scrollBar.Maximum = Math.Max(0, _items.Count - 1)
-            If _updating = 0 Then Invalidate()
+            Invalidate()
         End Sub
 
         Protected Overrides Sub OnMouseWheel(ByVal e As MouseEventArgs)
