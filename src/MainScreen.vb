@@ -600,7 +600,7 @@ Public Class MainScreen
         End Try
 
         ' df() being Nothing, or the task no longer passing the list view's status filter, removes
-        ' just this item in place instead of rebuilding the whole list.
+        ' the task's items in place instead of rebuilding the whole list.
         If taskForm.df() Is Nothing OrElse _
            (Settings.Current.TaskView = TaskView.List AndAlso _
             ((task.Complete AndAlso Not Settings.Current.ShowCompleted) OrElse _
@@ -608,28 +608,32 @@ Public Class MainScreen
 
             SenseListCtrl.BeginUpdate()
 
-            ' Neighbours are captured before removal because removing the item shifts the indexes.
-            ' Index 0 always holds menuFooter, so a task item's index is at least 1.
-            Dim index As Integer = control.Index
-            Dim previousObject As SenseListControl.ISenseListItem = Nothing
-            Dim nextObject As SenseListControl.ISenseListItem = Nothing
+            ' With category grouping the task has a copy under each of its categories, and each is
+            ' removed; otherwise buttonItems holds none and only this item is.
+            For Each copy As SensePanelCheckboxItem In buttonItems.Where(Function(item) item.Tag Is task).DefaultIfEmpty(control).ToList()
+                ' Neighbours are captured before removal because removing the item shifts the indexes.
+                ' Index 0 always holds menuFooter, so a task item's index is at least 1.
+                Dim index As Integer = copy.Index
+                Dim previousObject As SenseListControl.ISenseListItem = Nothing
+                Dim nextObject As SenseListControl.ISenseListItem = Nothing
 
-            If index > 0 Then
-                previousObject = SenseListCtrl.Item(index - 1)
-                If index + 1 < SenseListCtrl.Count Then
-                    nextObject = SenseListCtrl.Item(index + 1)
+                If index > 0 Then
+                    previousObject = SenseListCtrl.Item(index - 1)
+                    If index + 1 < SenseListCtrl.Count Then
+                        nextObject = SenseListCtrl.Item(index + 1)
+                    End If
                 End If
-            End If
 
-            SenseListCtrl.RemoveItem(control)
+                SenseListCtrl.RemoveItem(copy)
 
-            ' A divider left with no task below it, because the next item is another divider or
-            ' the end of the list, is removed as well.
-            If previousObject IsNot Nothing AndAlso TypeOf previousObject Is SensePanelDividerItem Then
-                If nextObject Is Nothing OrElse TypeOf nextObject Is SensePanelDividerItem Then
-                    SenseListCtrl.RemoveItem(previousObject)
+                ' A divider left with no task below it, because the next item is another divider or
+                ' the end of the list, is removed as well.
+                If previousObject IsNot Nothing AndAlso TypeOf previousObject Is SensePanelDividerItem Then
+                    If nextObject Is Nothing OrElse TypeOf nextObject Is SensePanelDividerItem Then
+                        SenseListCtrl.RemoveItem(previousObject)
+                    End If
                 End If
-            End If
+            Next
             SenseListCtrl.EndUpdate()
 
         ElseIf taskForm.df() IsNot Nothing AndAlso taskForm.dg() Then
@@ -671,7 +675,8 @@ Public Class MainScreen
                 VersionChecker.af()
             Catch ex As Exception
                 SenseMessageBox.Show(ex.Message, LocalizationState.ak(StringTable.dv(-2135735817)))
-                control.Status = ItemStatus.Off
+                task.Complete = Not completing
+                control.Status = oldValue
                 Return
             End Try
         End If
@@ -884,6 +889,7 @@ Public Class MainScreen
         ' Clearing the filter and unchecking every dynamic category item keeps the menu in line
         ' with the settings.
         Settings.Current.FilterCategories.Clear()
+        MenuFilterNoCategories.Checked = False
 
         For Each pair As KeyValuePair(Of String, Windows.Forms.MenuItem) In filterCategoryMenuItems
             pair.Value.Checked = False

@@ -32,6 +32,8 @@ Public NotInheritable Class VersionChecker
             End If
         Catch ex As Exception
             Return
+        Finally
+            If key IsNot Nothing Then key.Close()
         End Try
 
         If value Is Nothing Then

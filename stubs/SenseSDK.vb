@@ -96,24 +96,32 @@ Namespace StedySoft.SenseSDK
 
         Public Sub AddItem(ByVal listItem As ISenseListItem)
             _items.Add(listItem)
+            Renumber(_items.Count - 1)
             ItemsChanged()
         End Sub
 
         Public Sub RemoveItem(ByVal listItem As ISenseListItem)
+            Dim from As Integer = _items.IndexOf(listItem)
             _items.Remove(listItem)
+            Renumber(from)
             ItemsChanged()
         End Sub
 
         ''' <summary>
-        ''' Numbers the checkbox items by their place and fits the scroll bar to the list; between
-        ''' BeginUpdate and EndUpdate that waits for EndUpdate.
+        ''' Numbers the checkbox items from the given place on by their place in the list.
         ''' </summary>
-        Private Sub ItemsChanged()
-            If _updating > 0 Then Return
-            For index As Integer = 0 To _items.Count - 1
+        Private Sub Renumber(ByVal from As Integer)
+            For index As Integer = Math.Max(0, from) To _items.Count - 1
                 Dim checkbox = TryCast(_items(index), SensePanelCheckboxItem)
                 If checkbox IsNot Nothing Then checkbox.Index = index
             Next
+        End Sub
+
+        ''' <summary>
+        ''' Fits the scroll bar to the list; between BeginUpdate and EndUpdate that waits for EndUpdate.
+        ''' </summary>
+        Private Sub ItemsChanged()
+            If _updating > 0 Then Return
             _scrollBar.Maximum = Math.Max(0, _items.Count - 1)
             Invalidate()
         End Sub

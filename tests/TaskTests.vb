@@ -44,9 +44,9 @@ Public Class TaskTests
     End Sub
 
     <Fact>
-    Public Sub DeletingTheOnlyTaskOfAGroupRemovesItsDivider()
+    Public Sub DeletingATaskRemovesEveryCopyAndTheDividerLeftEmpty()
         Dim screen = Start(<Tasks>
-                               <Task Id="1" Subject="Solo" Categories="A"/>
+                               <Task Id="1" Subject="Solo" Categories=<%= "A" & StringTable.dv(-2135735428) & "B" %>/>
                                <Task Id="2" Subject="Other" Categories="B"/>
                            </Tasks>)
         screen.MenuGroupByCategory.PerformClick()
@@ -55,7 +55,8 @@ Public Class TaskTests
                          DirectCast(detail, TaskDetailForm).MenuDelete.PerformClick()
                      End Sub)
 
-        TaskItems(screen, "Solo").Single().PerformClick()
+        Assert.Equal({"footer", "== A", "Solo", "== B", "Solo", "Other"}, Rows(screen.SenseListCtrl))
+        TaskItems(screen, "Solo").Last().PerformClick()
 
         Assert.Equal({"footer", "== B", "Other"}, Rows(screen.SenseListCtrl))
         Assert.Null(StoredTask("Solo"))
