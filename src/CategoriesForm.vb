@@ -13,17 +13,17 @@ Public Class CategoriesForm
     Friend WithEvents MenuCancel As New MenuItem
 
     Public Sub New()
-        senseHeaderCtrl.Text = LocalizationState.ak(StringTable.dv(-2135734513))
+        senseHeaderCtrl.Text = LocalizationState.Translate(StringTable.dv(-2135734513))
         Text = senseHeaderCtrl.Text
-        MenuOk.Text = LocalizationState.ak("OK")
-        MenuCancel.Text = LocalizationState.ak("Cancel")
+        MenuOk.Text = LocalizationState.Translate("OK")
+        MenuCancel.Text = LocalizationState.Translate("Cancel")
         Menu = New MainMenu(New MenuItem() {MenuOk, MenuCancel})
 
         ' String.Empty stands for tasks without a category, as for the main window's No categories
         ' item.
         For Each category As String In Settings.Current.Categories.Concat({String.Empty})
             Dim item As New SensePanelCheckboxItem()
-            item.PrimaryText = If(category = String.Empty, LocalizationState.ak(StringTable.dv(-2135734508)), category)
+            item.PrimaryText = If(category = String.Empty, LocalizationState.Translate(StringTable.dv(-2135734508)), category)
             item.Tag = category
             item.ProcessEntireButton = True
             item.Status = If(Settings.Current.FilterCategories.Contains(category), ItemStatus.On, ItemStatus.Off)

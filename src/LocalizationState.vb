@@ -53,7 +53,7 @@ Partial Public NotInheritable Class LocalizationState
     ''' <summary>
     ''' Replaces each keyword of the language file that stands in the text by its translation.
     ''' </summary>
-    Public Shared Function ak(ByVal text As String) As String
+    Public Shared Function Translate(ByVal text As String) As String
         If XmlSettings IsNot Nothing Then
             For Each entry As XElement In From element In XmlSettings.Elements() Where element.@key <> String.Empty
                 text = text.Replace(entry.@key, entry.Value)
@@ -62,8 +62,8 @@ Partial Public NotInheritable Class LocalizationState
         Return text
     End Function
 
-    Public Shared Function ak(ByVal text As String, ByVal args As Object()) As String
-        Return String.Format(ak(text), args)
+    Public Shared Function Translate(ByVal text As String, ByVal args As Object()) As String
+        Return String.Format(Translate(text), args)
     End Function
 
 #End Region

@@ -84,7 +84,7 @@ Public Class MainScreen
     Private Sub MainScreen_Load(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Load
 
         messageWindow = New TaskMessageWindow()
-        _outlookSession = TaskWindowHelpers.ar()
+        _outlookSession = TaskWindowHelpers.GetOutlookSession()
         UpdateTaskViewMenu()
 
         'initialize menu checkstates here
@@ -100,38 +100,38 @@ Public Class MainScreen
         MenuGroupByCategory.Checked = Settings.Current.GroupBy = GroupBy.Category
 
         'Replace keywords on static local strings
-        Me.senseHeaderCtrl.Text = LocalizationState.ak(StringTable.dv(-2135734398))
-        MenuExit.Text = LocalizationState.ak(StringTable.dv(-2135734369))
-        MenuMenu.Text = LocalizationState.ak(StringTable.dv(-2135736045))
-        MenuRefresh.Text = LocalizationState.ak(StringTable.dv(-2135736055))
-        MenuNewTask.Text = LocalizationState.ak(StringTable.dv(-2135734297))
-        MenuFilter.Text = LocalizationState.ak(StringTable.dv(-2135735971))
-        MenuFilterActive.Text = LocalizationState.ak(StringTable.dv(-2135734295))
-        MenuFilterCompleted.Text = LocalizationState.ak(StringTable.dv(-2135734332))
-        MenuFilterAllTasks.Text = LocalizationState.ak(StringTable.dv(-2135734466))
-        MenuFilterNoCategories.Text = LocalizationState.ak(StringTable.dv(-2135734508))
-        MenuFilterCertainCategories.Text = LocalizationState.ak(StringTable.dv(-2135734513))
-        MenuSort.Text = LocalizationState.ak(StringTable.dv(-2135734431))
-        MenuSortAsc.Text = LocalizationState.ak(StringTable.dv(-2135734444))
-        MenuSortDesc.Text = LocalizationState.ak(StringTable.dv(-2135734458))
-        MenuSortDueDate.Text = LocalizationState.ak(StringTable.dv(-2135736144))
-        MenuSortPriority.Text = LocalizationState.ak(StringTable.dv(-2135734577))
-        MenuSortStartDate.Text = LocalizationState.ak(StringTable.dv(-2135736173))
-        MenuSortStatus.Text = LocalizationState.ak(StringTable.dv(-2135734566))
-        MenuSortSubject.Text = LocalizationState.ak(StringTable.dv(-2135736078))
-        MenuGroupBy.Text = LocalizationState.ak(StringTable.dv(-2135734455))
-        MenuGroupByCategory.Text = LocalizationState.ak(StringTable.dv(-2135735958))
-        MenuSettings.Text = LocalizationState.ak(StringTable.dv(-2135734657))
-        MenuRereadCategories.Text = LocalizationState.ak(StringTable.dv(-2135735109))
+        Me.senseHeaderCtrl.Text = LocalizationState.Translate(StringTable.dv(-2135734398))
+        MenuExit.Text = LocalizationState.Translate(StringTable.dv(-2135734369))
+        MenuMenu.Text = LocalizationState.Translate(StringTable.dv(-2135736045))
+        MenuRefresh.Text = LocalizationState.Translate(StringTable.dv(-2135736055))
+        MenuNewTask.Text = LocalizationState.Translate(StringTable.dv(-2135734297))
+        MenuFilter.Text = LocalizationState.Translate(StringTable.dv(-2135735971))
+        MenuFilterActive.Text = LocalizationState.Translate(StringTable.dv(-2135734295))
+        MenuFilterCompleted.Text = LocalizationState.Translate(StringTable.dv(-2135734332))
+        MenuFilterAllTasks.Text = LocalizationState.Translate(StringTable.dv(-2135734466))
+        MenuFilterNoCategories.Text = LocalizationState.Translate(StringTable.dv(-2135734508))
+        MenuFilterCertainCategories.Text = LocalizationState.Translate(StringTable.dv(-2135734513))
+        MenuSort.Text = LocalizationState.Translate(StringTable.dv(-2135734431))
+        MenuSortAsc.Text = LocalizationState.Translate(StringTable.dv(-2135734444))
+        MenuSortDesc.Text = LocalizationState.Translate(StringTable.dv(-2135734458))
+        MenuSortDueDate.Text = LocalizationState.Translate(StringTable.dv(-2135736144))
+        MenuSortPriority.Text = LocalizationState.Translate(StringTable.dv(-2135734577))
+        MenuSortStartDate.Text = LocalizationState.Translate(StringTable.dv(-2135736173))
+        MenuSortStatus.Text = LocalizationState.Translate(StringTable.dv(-2135734566))
+        MenuSortSubject.Text = LocalizationState.Translate(StringTable.dv(-2135736078))
+        MenuGroupBy.Text = LocalizationState.Translate(StringTable.dv(-2135734455))
+        MenuGroupByCategory.Text = LocalizationState.Translate(StringTable.dv(-2135735958))
+        MenuSettings.Text = LocalizationState.Translate(StringTable.dv(-2135734657))
+        MenuRereadCategories.Text = LocalizationState.Translate(StringTable.dv(-2135735109))
 
         UpdateTaskViewMenu()
 
-        ' This extra Settings entry is added only when VersionChecker.ac() is true, and it is
-        ' enabled according to VersionChecker.ae().
-        If VersionChecker.ac() Then
+        ' This extra Settings entry is added only when VersionChecker.VersionFound() is true, and
+        ' it is enabled according to VersionChecker.FileExists().
+        If VersionChecker.VersionFound() Then
             Dim menuitem As New System.Windows.Forms.MenuItem()
-            menuitem.Text = LocalizationState.ak(StringTable.dv(-2135735150))
-            menuitem.Enabled = VersionChecker.ae()
+            menuitem.Text = LocalizationState.Translate(StringTable.dv(-2135735150))
+            menuitem.Enabled = VersionChecker.FileExists()
             AddHandler menuitem.Click, AddressOf menuOptions_Click
             MenuSettings.MenuItems.Add(menuitem)
         End If
@@ -149,17 +149,17 @@ Public Class MainScreen
         '
         'menuFooter
         '
-        menuFooter.Text = LocalizationState.ak(StringTable.dv(-2135734297))
+        menuFooter.Text = LocalizationState.Translate(StringTable.dv(-2135734297))
         menuFooter.Tag = StringTable.dv(-2135735487)
         menuFooter.ShowSeparator = True
 
         AddHandler menuFooter.OnClick, AddressOf CreateNewTask
 
-        menuDivider.Text = LocalizationState.ak(StringTable.dv(-2135734398))
+        menuDivider.Text = LocalizationState.Translate(StringTable.dv(-2135734398))
         menuDivider.Tag = StringTable.dv(-2135735487)
 
         If Settings.Current.FilterCategories.Count > 0 Then
-            _outlookSession.Tasks.Items.Sort(NativeDrawing.am(Settings.Current.SortBy), _
+            _outlookSession.Tasks.Items.Sort(NativeDrawing.SortColumn(Settings.Current.SortBy), _
                                              Settings.Current.SortDirection = SortDirection.Descending)
         End If
         RefreshTaskList()
@@ -171,12 +171,12 @@ Public Class MainScreen
         ' are disabled there.
         Select Case Settings.Current.TaskView
             Case TaskView.List
-                MenuToggle.Text = LocalizationState.ak(StringTable.dv(-2135735165))
+                MenuToggle.Text = LocalizationState.Translate(StringTable.dv(-2135735165))
                 Me.MenuFilter.Enabled = True
                 Me.MenuSort.Enabled = True
                 Me.MenuGroupBy.Enabled = True
             Case TaskView.Agenda
-                MenuToggle.Text = LocalizationState.ak(StringTable.dv(-2135735052))
+                MenuToggle.Text = LocalizationState.Translate(StringTable.dv(-2135735052))
                 Me.MenuFilter.Enabled = False
                 Me.MenuSort.Enabled = False
                 Me.MenuGroupBy.Enabled = False
@@ -192,8 +192,8 @@ Public Class MainScreen
         Me.SenseListCtrl.Clear()
         ' Images are reloaded before any item is built because StylizeFollowUp reads them for each
         ' thumbnail.
-        imageHigh = NativeDrawing.am(StringTable.dv(-2135735045))
-        imageLow = NativeDrawing.am(StringTable.dv(-2135735081))
+        imageHigh = NativeDrawing.LoadImage(StringTable.dv(-2135735045))
+        imageLow = NativeDrawing.LoadImage(StringTable.dv(-2135735081))
         ' menuFooter is always the first item, at index 0. An error in a view clears the whole
         ' list, footer included.
         SenseListCtrl.AddItem(menuFooter)
@@ -205,12 +205,12 @@ Public Class MainScreen
                     DoListView()
             End Select
         Catch ex As Exception
-            SenseMessageBox.Show(ex.Message, LocalizationState.ak(StringTable.dv(-2135735817)))
+            SenseMessageBox.Show(ex.Message, LocalizationState.Translate(StringTable.dv(-2135735817)))
             SenseListCtrl.Clear()
         End Try
 
         ' Runs after the Try block, so it still runs when a view fails.
-        NativeDrawing.am(SenseListCtrl)
+        NativeDrawing.ScrollToTop(SenseListCtrl)
         SenseListCtrl.EndUpdate()
         Cursor.Current = Cursors.Default
 
@@ -325,19 +325,19 @@ Public Class MainScreen
                 Dim divider As New SensePanelDividerItem()
                 Select Case currentSection
                     Case DueGroup.NoDueDate
-                        divider.Text = LocalizationState.ak(StringTable.dv(-2135735237))
+                        divider.Text = LocalizationState.Translate(StringTable.dv(-2135735237))
                     Case DueGroup.Today
-                        divider.Text = LocalizationState.ak(StringTable.dv(-2135735252))
+                        divider.Text = LocalizationState.Translate(StringTable.dv(-2135735252))
                     Case DueGroup.Tomorrow
-                        divider.Text = LocalizationState.ak(StringTable.dv(-2135735280))
+                        divider.Text = LocalizationState.Translate(StringTable.dv(-2135735280))
                     Case DueGroup.ThisWeek
-                        divider.Text = LocalizationState.ak(StringTable.dv(-2135735293))
+                        divider.Text = LocalizationState.Translate(StringTable.dv(-2135735293))
                     Case DueGroup.NextWeek
-                        divider.Text = LocalizationState.ak(StringTable.dv(-2135735182))
+                        divider.Text = LocalizationState.Translate(StringTable.dv(-2135735182))
                     Case DueGroup.ThisMonth
-                        divider.Text = LocalizationState.ak(StringTable.dv(-2135735195))
+                        divider.Text = LocalizationState.Translate(StringTable.dv(-2135735195))
                     Case DueGroup.NextMonth
-                        divider.Text = LocalizationState.ak(StringTable.dv(-2135735211))
+                        divider.Text = LocalizationState.Translate(StringTable.dv(-2135735211))
                     Case DueGroup.Later
                         ' Later tasks get no divider and, through the check below, are never
                         ' listed. They still end the current section, so the buffered tasks above
@@ -407,7 +407,7 @@ Public Class MainScreen
         End If
 
         Dim sortDescending As Boolean = Settings.Current.SortDirection = SortDirection.Descending
-        Dim sortColumn As String = NativeDrawing.am(Settings.Current.SortBy)
+        Dim sortColumn As String = NativeDrawing.SortColumn(Settings.Current.SortBy)
 
         Dim success As Boolean
         ' A failed sort is ignored and the tasks are listed in their restricted order.
@@ -495,7 +495,7 @@ Public Class MainScreen
                 Dim divider As New SensePanelDividerItem()
 
                 If kvp.Key = noCategory Then
-                    divider.Text = LocalizationState.ak(StringTable.dv(-2135734807))
+                    divider.Text = LocalizationState.Translate(StringTable.dv(-2135734807))
                 Else
                     divider.Text = kvp.Key
                 End If
@@ -534,13 +534,13 @@ Public Class MainScreen
         Dim newTask As New Task()
         newTask.ReminderSet = False
         newTasksForm = New TaskEditForm(TaskEditForm.TaskEditorMode.Create)
-        newTasksForm.fe(newTask)
+        newTasksForm.SetTask(newTask)
         newTasksForm.Owner = Me
         Try
             If newTasksForm.ShowDialog() = Windows.Forms.DialogResult.OK Then
             End If
         Catch ex As Exception
-            SenseMessageBox.Show(ex.Message, LocalizationState.ak(StringTable.dv(-2135735817)))
+            SenseMessageBox.Show(ex.Message, LocalizationState.Translate(StringTable.dv(-2135735817)))
             Me.BringToFront()
         End Try
 
@@ -562,9 +562,9 @@ Public Class MainScreen
         ' A completion date takes precedence over a due date; a task with neither gets no
         ' secondary text.
         If task.Complete Then
-            body.SecondaryText = CStr(LocalizationState.ak(StringTable.dv(-2135734820), New Object() {task.DateCompleted.ToShortDateString()}))
+            body.SecondaryText = CStr(LocalizationState.Translate(StringTable.dv(-2135734820), New Object() {task.DateCompleted.ToShortDateString()}))
         ElseIf task.DueDate <> noDueDate Then
-            body.SecondaryText = CStr(LocalizationState.ak(StringTable.dv(-2135734838), New Object() {task.DueDate.ToShortDateString()}))
+            body.SecondaryText = CStr(LocalizationState.Translate(StringTable.dv(-2135734838), New Object() {task.DueDate.ToShortDateString()}))
         Else
             body.SecondaryText = String.Empty
         End If
@@ -595,13 +595,13 @@ Public Class MainScreen
 
         Catch ex As Exception
             Cursor.Current = Cursors.Default
-            SenseMessageBox.Show(ex.Message, LocalizationState.ak(StringTable.dv(-2135735817)))
+            SenseMessageBox.Show(ex.Message, LocalizationState.Translate(StringTable.dv(-2135735817)))
             Me.BringToFront()
         End Try
 
-        ' df() being Nothing, or the task no longer passing the list view's status filter, removes
-        ' the task's items in place instead of rebuilding the whole list.
-        If taskForm.df() Is Nothing OrElse _
+        ' GetTask() being Nothing, or the task no longer passing the list view's status filter,
+        ' removes the task's items in place instead of rebuilding the whole list.
+        If taskForm.GetTask() Is Nothing OrElse _
            (Settings.Current.TaskView = TaskView.List AndAlso _
             ((task.Complete AndAlso Not Settings.Current.ShowCompleted) OrElse _
              (Not task.Complete AndAlso Not Settings.Current.ShowActive))) Then
@@ -636,7 +636,7 @@ Public Class MainScreen
             Next
             SenseListCtrl.EndUpdate()
 
-        ElseIf taskForm.df() IsNot Nothing AndAlso taskForm.dg() Then
+        ElseIf taskForm.GetTask() IsNot Nothing AndAlso taskForm.WasEdited() Then
 
             ' The list view is always rebuilt because an edit can change sort order, grouping or
             ' filtering. The agenda is rebuilt only if the due date changed, which can move the
@@ -672,9 +672,9 @@ Public Class MainScreen
             task.Complete = completing
             Try
                 task.Update()
-                VersionChecker.af()
+                VersionChecker.StartFile()
             Catch ex As Exception
-                SenseMessageBox.Show(ex.Message, LocalizationState.ak(StringTable.dv(-2135735817)))
+                SenseMessageBox.Show(ex.Message, LocalizationState.Translate(StringTable.dv(-2135735817)))
                 task.Complete = Not completing
                 control.Status = oldValue
                 Return
@@ -694,7 +694,7 @@ Public Class MainScreen
             ' With category grouping the same Task appears under each of its categories as
             ' separate checkbox items. Every item whose Tag is this same Task object is restyled
             ' so all copies show the new state.
-            If Settings.Current.TaskView = TaskView.List AndAlso Settings.Current.GroupBy = GroupBy.Category AndAlso TaskCategories.ag(task).Count > 1 Then
+            If Settings.Current.TaskView = TaskView.List AndAlso Settings.Current.GroupBy = GroupBy.Category AndAlso TaskCategories.GetCategories(task).Count > 1 Then
                 For Each ischeckbox As SensePanelCheckboxItem In From item As SensePanelCheckboxItem In buttonItems Where item.Tag Is task
                     StylizeFollowUp(ischeckbox, CType(ischeckbox.Tag, Task))
                 Next
@@ -712,7 +712,7 @@ Public Class MainScreen
     End Sub
 
     Private Sub menuOptions_Click(ByVal sender As Object, ByVal e As EventArgs)
-        VersionChecker.af()
+        VersionChecker.StartFile()
     End Sub
 
     Private Sub menuRefresh_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuRefresh.Click
@@ -909,14 +909,14 @@ Public Class MainScreen
     Private Sub menuClearCategories_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuRereadCategories.Click
 
         Dim dialresult As DialogResult
-        dialresult = SenseMessageBox.Show(LocalizationState.ak(StringTable.dv(-2135733589)), LocalizationState.ak(StringTable.dv(-2135733619)), SenseMessageBoxButtons.YesNo)
-        ' Stored categories are cleared only on Yes, but aw() runs either way.
+        dialresult = SenseMessageBox.Show(LocalizationState.Translate(StringTable.dv(-2135733589)), LocalizationState.Translate(StringTable.dv(-2135733619)), SenseMessageBoxButtons.YesNo)
+        ' Stored categories are cleared only on Yes, but RereadCategories() runs either way.
         If dialresult = Windows.Forms.DialogResult.Yes Then
             Settings.Current.Categories.Clear()
         End If
 
         Cursor.Current = Cursors.WaitCursor
-        TaskWindowHelpers.aw()
+        TaskWindowHelpers.RereadCategories()
         Cursor.Current = Cursors.Default
 
     End Sub

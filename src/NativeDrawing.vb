@@ -41,7 +41,7 @@ Public NotInheritable Class NativeDrawing
     ''' <summary>
     ''' The name of the store's Task property that the list is sorted by.
     ''' </summary>
-    Public Shared Function am(ByVal field As SortField) As String
+    Public Shared Function SortColumn(ByVal field As SortField) As String
         Select Case field
             Case SortField.Status
                 Return "Complete"
@@ -59,14 +59,14 @@ Public NotInheritable Class NativeDrawing
     ''' <summary>
     ''' The image of that name from the program's resources, or Nothing where there is none.
     ''' </summary>
-    Public Shared Function am(ByVal name As String) As Image
+    Public Shared Function LoadImage(ByVal name As String) As Image
         Return TryCast(AppResources.GetResourceManager().GetObject(name, AppResources.GetCulture()), Image)
     End Function
 
     ''' <summary>
     ''' Brings a rebuilt list back to its first item.
     ''' </summary>
-    Public Shared Sub am(ByVal list As StedySoft.SenseSDK.SenseListControl)
+    Public Shared Sub ScrollToTop(ByVal list As StedySoft.SenseSDK.SenseListControl)
         list.TopIndex = 0
     End Sub
 

@@ -17,10 +17,10 @@ Public Class TaskDetailForm
 
     Public Sub New(ByVal task As Task)
         _task = task
-        MenuDone.Text = LocalizationState.ak("Done")
-        MenuEdit.Text = LocalizationState.ak("Edit")
-        MenuDelete.Text = LocalizationState.ak("Delete")
-        Dim menuMenu As New MenuItem(LocalizationState.ak(StringTable.dv(-2135736045)), New MenuItem() {MenuEdit, MenuDelete})
+        MenuDone.Text = LocalizationState.Translate("Done")
+        MenuEdit.Text = LocalizationState.Translate("Edit")
+        MenuDelete.Text = LocalizationState.Translate("Delete")
+        Dim menuMenu As New MenuItem(LocalizationState.Translate(StringTable.dv(-2135736045)), New MenuItem() {MenuEdit, MenuDelete})
         Menu = New MainMenu(New MenuItem() {MenuDone, menuMenu})
 
         ClientSize = New Size(240, 268)
@@ -32,33 +32,33 @@ Public Class TaskDetailForm
     ''' <summary>
     ''' The task shown, or Nothing once it has been deleted.
     ''' </summary>
-    Public Function df() As Task
+    Public Function GetTask() As Task
         Return _task
     End Function
 
     ''' <summary>
     ''' True once the task was edited.
     ''' </summary>
-    Public Function dg() As Boolean
+    Public Function WasEdited() As Boolean
         Return _edited
     End Function
 
     Private Sub ShowTask()
         senseHeaderCtrl.Text = _task.Subject
         Text = _task.Subject
-        details.Text = LocalizationState.ak("Status: {0}" & vbCrLf & "Importance: {1}" & vbCrLf & "Start date: {2}" & vbCrLf & _
-                                            "Due date: {3}" & vbCrLf & "Categories: {4}", New Object() { _
-            LocalizationState.ak(If(_task.Complete, "Completed", "Active")), LocalizationState.ak(_task.Importance.ToString()), _
+        details.Text = LocalizationState.Translate("Status: {0}" & vbCrLf & "Importance: {1}" & vbCrLf & "Start date: {2}" & vbCrLf & _
+                                                   "Due date: {3}" & vbCrLf & "Categories: {4}", New Object() { _
+            LocalizationState.Translate(If(_task.Complete, "Completed", "Active")), LocalizationState.Translate(_task.Importance.ToString()), _
             DateText(_task.StartDate), DateText(_task.DueDate), _task.Categories})
     End Sub
 
     Private Shared Function DateText(ByVal value As Date) As String
-        Return If(value = Date.MinValue, LocalizationState.ak("None"), value.ToShortDateString())
+        Return If(value = Date.MinValue, LocalizationState.Translate("None"), value.ToShortDateString())
     End Function
 
     Private Sub MenuEdit_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuEdit.Click
         Dim editForm As New TaskEditForm(TaskEditForm.TaskEditorMode.Edit)
-        editForm.fe(_task)
+        editForm.SetTask(_task)
         editForm.Owner = Me
         If editForm.ShowDialog() = DialogResult.OK Then
             _edited = True
@@ -67,7 +67,7 @@ Public Class TaskDetailForm
     End Sub
 
     Private Sub MenuDelete_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuDelete.Click
-        If SenseMessageBox.Show(LocalizationState.ak("Delete this task?"), LocalizationState.ak("Delete"), SenseMessageBoxButtons.YesNo) = DialogResult.Yes Then
+        If SenseMessageBox.Show(LocalizationState.Translate("Delete this task?"), LocalizationState.Translate("Delete"), SenseMessageBoxButtons.YesNo) = DialogResult.Yes Then
             _task.Delete()
             _task = Nothing
             Close()

@@ -28,19 +28,19 @@ Public Class TaskEditForm
 
     Public Sub New(ByVal mode As TaskEditorMode)
         _mode = mode
-        senseHeaderCtrl.Text = LocalizationState.ak(If(mode = TaskEditorMode.Create, StringTable.dv(-2135734297), "Edit task"))
+        senseHeaderCtrl.Text = LocalizationState.Translate(If(mode = TaskEditorMode.Create, StringTable.dv(-2135734297), "Edit task"))
         Text = senseHeaderCtrl.Text
-        MenuOk.Text = LocalizationState.ak("OK")
-        MenuCancel.Text = LocalizationState.ak("Cancel")
+        MenuOk.Text = LocalizationState.Translate("OK")
+        MenuCancel.Text = LocalizationState.Translate("Cancel")
         Menu = New MainMenu(New MenuItem() {MenuOk, MenuCancel})
 
-        ImportanceBox.Items.AddRange(New Object() {LocalizationState.ak("Low"), LocalizationState.ak("Normal"), LocalizationState.ak("High")})
+        ImportanceBox.Items.AddRange(New Object() {LocalizationState.Translate("Low"), LocalizationState.Translate("Normal"), LocalizationState.Translate("High")})
         AddField("Subject", SubjectBox)
         AddField("Importance", ImportanceBox)
         AddField("Start date", StartDatePicker)
         AddField("Due date", DueDatePicker)
         AddField("Categories", CategoriesBox)
-        CompleteBox.Text = LocalizationState.ak("Complete")
+        CompleteBox.Text = LocalizationState.Translate("Complete")
         fields.Controls.Add(CompleteBox)
 
         ClientSize = New Size(240, 268)
@@ -49,7 +49,7 @@ Public Class TaskEditForm
     End Sub
 
     Private Sub AddField(ByVal label As String, ByVal field As Control)
-        fields.Controls.Add(New Label With {.Text = LocalizationState.ak(label), .AutoSize = True})
+        fields.Controls.Add(New Label With {.Text = LocalizationState.Translate(label), .AutoSize = True})
         field.Width = 215
         fields.Controls.Add(field)
     End Sub
@@ -58,7 +58,7 @@ Public Class TaskEditForm
     ''' Hands the dialog the task to fill in. A date that is not set (Date.MinValue) leaves its
     ''' box unticked.
     ''' </summary>
-    Public Sub fe(ByVal task As Task)
+    Public Sub SetTask(ByVal task As Task)
         _task = task
         SubjectBox.Text = task.Subject
         ImportanceBox.SelectedIndex = task.Importance
@@ -79,7 +79,7 @@ Public Class TaskEditForm
         _task.Complete = CompleteBox.Checked
 
         If _mode = TaskEditorMode.Create Then
-            TaskWindowHelpers.ar().Tasks.Items.Add(_task)
+            TaskWindowHelpers.GetOutlookSession().Tasks.Items.Add(_task)
         Else
             _task.Update()
         End If

@@ -42,7 +42,7 @@ Friend Module TaskWindowHelpers
         Application.Run(MainForm())
     End Sub
 
-    Public Function ar() As Microsoft.WindowsMobile.PocketOutlook.OutlookSession
+    Public Function GetOutlookSession() As Microsoft.WindowsMobile.PocketOutlook.OutlookSession
         Return OutlookSession
     End Function
 
@@ -80,10 +80,10 @@ Friend Module TaskWindowHelpers
     ''' Reads the categories of every task into the settings, each once, and rebuilds the
     ''' category filter menu.
     ''' </summary>
-    Public Sub aw()
+    Public Sub RereadCategories()
         Dim tasks = OutlookSession.Tasks.Items
         For inx As Integer = 0 To tasks.Count - 1
-            For Each category As String In TaskCategories.ag(tasks.Item(inx))
+            For Each category As String In TaskCategories.GetCategories(tasks.Item(inx))
                 If Not Settings.Current.Categories.Contains(category) Then
                     Settings.Current.Categories.Add(category)
                 End If

@@ -75,18 +75,18 @@ Public NotInheritable Class VersionChecker
 
 #Region " Functions "
 
-    Public Shared Function ac() As Boolean
+    Public Shared Function VersionFound() As Boolean
         Return _found
     End Function
 
-    Public Shared Function ae() As Boolean
+    Public Shared Function FileExists() As Boolean
         Return _fileExists
     End Function
 
     ''' <summary>
     ''' Starts the optional file where it exists.
     ''' </summary>
-    Public Shared Sub af()
+    Public Shared Sub StartFile()
         If _fileExists Then
             Process.Start("")
         End If

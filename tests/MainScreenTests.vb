@@ -18,7 +18,7 @@ Public Class MainScreenTests
                     screen.MenuFilterCompleted.Checked And screen.MenuFilterAllTasks.Checked)
         Assert.False(screen.MenuGroupByCategory.Checked)
         ' The optional Settings item comes only with a found version, and there is none here.
-        Assert.False(VersionChecker.ac())
+        Assert.False(VersionChecker.VersionFound())
         Assert.Equal(1, screen.MenuSettings.MenuItems.Count)
     End Sub
 
@@ -76,7 +76,7 @@ Public Class MainScreenTests
                                <Task Id="2" Subject="Report" Categories="Work"/>
                                <Task Id="3" Subject="Loose"/>
                            </Tasks>)
-        TaskWindowHelpers.aw()
+        TaskWindowHelpers.RereadCategories()
         screen.MenuGroupByCategory.PerformClick()
         Dim work = screen.MenuFilter.MenuItems.Cast(Of MenuItem)().Single(Function(item) item.Text = "Work")
 
@@ -103,7 +103,7 @@ Public Class MainScreenTests
                                <Task Id="1" Subject="x" Categories="A"/>
                                <Task Id="2" Subject="y" Categories="B"/>
                            </Tasks>)
-        TaskWindowHelpers.aw()
+        TaskWindowHelpers.RereadCategories()
         Dim listed As String() = Nothing
         OnNextDialog(Sub(form)
                          Dim dialog = DirectCast(form, CategoriesForm)
@@ -146,7 +146,7 @@ Public Class MainScreenTests
     <Fact>
     Public Sub RefreshRebuildsTheListFromTheSession()
         Dim screen = Start(<Tasks><Task Id="1" Subject="Before"/></Tasks>)
-        TaskWindowHelpers.ar().Tasks.Items.Item(0).Subject = "After"
+        TaskWindowHelpers.GetOutlookSession().Tasks.Items.Item(0).Subject = "After"
 
         screen.MenuRefresh.PerformClick()
 
@@ -211,11 +211,11 @@ Public Class MainScreenTests
             LocalizationState.InitializeSettings()
             Dim screen = Start(<Tasks/>)
             Assert.Equal("My tasks", screen.senseHeaderCtrl.Text)
-            Assert.Equal("Fällig am 3", LocalizationState.ak("Due am {0}", New Object() {3}))
+            Assert.Equal("Fällig am 3", LocalizationState.Translate("Due am {0}", New Object() {3}))
 
             File.WriteAllText(languageFile, "<language><text")
             LocalizationState.InitializeSettings()
-            Assert.Equal("Due", LocalizationState.ak("Due"))
+            Assert.Equal("Due", LocalizationState.Translate("Due"))
         Finally
             File.Delete(languageFile)
             LocalizationState.InitializeSettings()

@@ -29,7 +29,7 @@ Public Class MessageWindowTests
               </Tasks>)
         Dim shown As String = Nothing
         OnNextDialog(Sub(detail)
-                         shown = DirectCast(detail, TaskDetailForm).df().Subject
+                         shown = DirectCast(detail, TaskDetailForm).GetTask().Subject
                          detail.Close()
                      End Sub)
 

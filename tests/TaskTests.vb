@@ -33,7 +33,7 @@ Public Class TaskTests
                                           edit.MenuOk.PerformClick()
                                       End Sub)
                          DirectCast(detail, TaskDetailForm).MenuEdit.PerformClick()
-                         Assert.True(DirectCast(detail, TaskDetailForm).dg())
+                         Assert.True(DirectCast(detail, TaskDetailForm).WasEdited())
                          DirectCast(detail, TaskDetailForm).MenuDone.PerformClick()
                      End Sub)
 
