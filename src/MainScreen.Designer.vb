@@ -52,12 +52,12 @@ Partial Class MainScreen
         Me.MenuExit = New System.Windows.Forms.MenuItem()
         Me.senseHeaderCtrl = New StedySoft.SenseSDK.SenseHeaderControl()
         Me.SenseListCtrl = New StedySoft.SenseSDK.SenseListControl()
-        Dim menuSep05 As System.Windows.Forms.MenuItem = New System.Windows.Forms.MenuItem()
+        Dim separatorAfterCompleted As System.Windows.Forms.MenuItem = New System.Windows.Forms.MenuItem()
         Me.SuspendLayout()
         '
-        'menuSep05
+        'separatorAfterCompleted
         '
-        menuSep05.Text = StringTable.dv(-2135736028)
+        separatorAfterCompleted.Text = StringTable.dv(-2135736028)
         '
         'mainMenu
         '
@@ -107,7 +107,7 @@ Partial Class MainScreen
         '
         Me.MenuFilter.MenuItems.Add(Me.MenuFilterActive)
         Me.MenuFilter.MenuItems.Add(Me.MenuFilterCompleted)
-        Me.MenuFilter.MenuItems.Add(menuSep05)
+        Me.MenuFilter.MenuItems.Add(separatorAfterCompleted)
         Me.MenuFilter.MenuItems.Add(Me.MenuFilterCertainCategories)
         Me.MenuFilter.MenuItems.Add(Me.FilterSeparator)
         Me.MenuFilter.MenuItems.Add(Me.MenuFilterAllTasks)

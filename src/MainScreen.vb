@@ -62,15 +62,15 @@ Public Class MainScreen
             filterCategoryMenuItems.Clear()
 
             For Each category As String In Settings.Current.Categories
-                Dim follow_item As New Windows.Forms.MenuItem
-                follow_item.Text = category
-                If Settings.Current.FilterCategories.Contains(category) Then follow_item.Checked = True
-                AddHandler follow_item.Click, AddressOf menuCategory_Click
+                Dim categoryItem As New Windows.Forms.MenuItem
+                categoryItem.Text = category
+                If Settings.Current.FilterCategories.Contains(category) Then categoryItem.Checked = True
+                AddHandler categoryItem.Click, AddressOf menuCategory_Click
                 ' Dictionary.Add throws on a duplicate key, so a category name appearing twice in
                 ' Settings.Current.Categories fails here.
-                filterCategoryMenuItems.Add(category, follow_item)
+                filterCategoryMenuItems.Add(category, categoryItem)
                 ' Category items are appended after the fixed filter items.
-                MenuFilter.MenuItems.Add(follow_item)
+                MenuFilter.MenuItems.Add(categoryItem)
             Next
 
         End SyncLock
@@ -650,9 +650,9 @@ Public Class MainScreen
 
             If canChangeView Then
                 ' TopIndex is kept across the rebuild so the list does not jump back to the top.
-                Dim topment As Integer = SenseListCtrl.TopIndex
+                Dim topIndex As Integer = SenseListCtrl.TopIndex
                 RefreshTaskList()
-                SenseListCtrl.TopIndex = topment
+                SenseListCtrl.TopIndex = topIndex
             Else
                 StylizeFollowUp(control, CType(control.Tag, Task))
             End If
@@ -682,12 +682,12 @@ Public Class MainScreen
         End If
 
         If task.IsRecurring Then
-            Dim ment As Integer = SenseListCtrl.TopIndex
+            Dim topIndex As Integer = SenseListCtrl.TopIndex
             RefreshTaskList()
             ' The rebuilt list may have fewer items than before, so the old TopIndex is restored
             ' only while it is still in range.
-            If ment < SenseListCtrl.Count Then
-                SenseListCtrl.TopIndex = ment
+            If topIndex < SenseListCtrl.Count Then
+                SenseListCtrl.TopIndex = topIndex
             End If
         Else
             StylizeFollowUp(control, CType(control.Tag, Task))
@@ -695,8 +695,8 @@ Public Class MainScreen
             ' separate checkbox items. Every item whose Tag is this same Task object is restyled
             ' so all copies show the new state.
             If Settings.Current.TaskView = TaskView.List AndAlso Settings.Current.GroupBy = GroupBy.Category AndAlso TaskCategories.GetCategories(task).Count > 1 Then
-                For Each ischeckbox As SensePanelCheckboxItem In From item As SensePanelCheckboxItem In buttonItems Where item.Tag Is task
-                    StylizeFollowUp(ischeckbox, CType(ischeckbox.Tag, Task))
+                For Each copy As SensePanelCheckboxItem In From item As SensePanelCheckboxItem In buttonItems Where item.Tag Is task
+                    StylizeFollowUp(copy, CType(copy.Tag, Task))
                 Next
             End If
         End If
