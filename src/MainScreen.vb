@@ -537,8 +537,7 @@ Public Class MainScreen
         newTasksForm.SetTask(newTask)
         newTasksForm.Owner = Me
         Try
-            If newTasksForm.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            End If
+            newTasksForm.ShowDialog()
         Catch ex As Exception
             SenseMessageBox.Show(ex.Message, LocalizationState.Translate(StringTable.dv(-2135735817)))
             Me.BringToFront()
@@ -549,9 +548,8 @@ Public Class MainScreen
 
     End Sub
 
-    Private Sub StylizeFollowUp(ByVal taskItemBody As SensePanelCheckboxItem, ByVal task As Task)
+    Private Sub StylizeFollowUp(ByVal body As SensePanelCheckboxItem, ByVal task As Task)
 
-        Dim body As SensePanelCheckboxItem = taskItemBody
         body.ProcessEntireButton = False
         ' Tag holds the Task itself. The click and status handlers, and the importance ordering in
         ' the agenda, all read it back from here.
@@ -562,9 +560,9 @@ Public Class MainScreen
         ' A completion date takes precedence over a due date; a task with neither gets no
         ' secondary text.
         If task.Complete Then
-            body.SecondaryText = CStr(LocalizationState.Translate(StringTable.dv(-2135734820), New Object() {task.DateCompleted.ToShortDateString()}))
+            body.SecondaryText = LocalizationState.Translate(StringTable.dv(-2135734820), New Object() {task.DateCompleted.ToShortDateString()})
         ElseIf task.DueDate <> noDueDate Then
-            body.SecondaryText = CStr(LocalizationState.Translate(StringTable.dv(-2135734838), New Object() {task.DueDate.ToShortDateString()}))
+            body.SecondaryText = LocalizationState.Translate(StringTable.dv(-2135734838), New Object() {task.DueDate.ToShortDateString()})
         Else
             body.SecondaryText = String.Empty
         End If
@@ -586,7 +584,6 @@ Public Class MainScreen
         Dim task As Task = CType(control.Tag, Task)
         Dim taskForm As New TaskDetailForm(task)
         taskForm.Owner = Me
-        Dim categories As String = task.Categories
         ' Captured before the dialog so a changed due date can be detected afterwards.
         Dim duedate As Date = task.DueDate
         Try
@@ -654,7 +651,7 @@ Public Class MainScreen
                 RefreshTaskList()
                 SenseListCtrl.TopIndex = topIndex
             Else
-                StylizeFollowUp(control, CType(control.Tag, Task))
+                StylizeFollowUp(control, task)
             End If
 
         End If
@@ -690,13 +687,13 @@ Public Class MainScreen
                 SenseListCtrl.TopIndex = topIndex
             End If
         Else
-            StylizeFollowUp(control, CType(control.Tag, Task))
+            StylizeFollowUp(control, task)
             ' With category grouping the same Task appears under each of its categories as
             ' separate checkbox items. Every item whose Tag is this same Task object is restyled
             ' so all copies show the new state.
             If Settings.Current.TaskView = TaskView.List AndAlso Settings.Current.GroupBy = GroupBy.Category AndAlso TaskCategories.GetCategories(task).Count > 1 Then
                 For Each copy As SensePanelCheckboxItem In From item As SensePanelCheckboxItem In buttonItems Where item.Tag Is task
-                    StylizeFollowUp(copy, CType(copy.Tag, Task))
+                    StylizeFollowUp(copy, task)
                 Next
             End If
         End If
@@ -901,8 +898,7 @@ Public Class MainScreen
 
     Private Sub menuGroupByCategory_Click(ByVal sender As Object, ByVal e As EventArgs) Handles MenuGroupByCategory.Click
         MenuGroupByCategory.Checked = Not MenuGroupByCategory.Checked
-        ' The cast relies on GroupBy having None as 0 and Category as 1.
-        Settings.Current.GroupBy = CType(If(MenuGroupByCategory.Checked, 1, 0), GroupBy)
+        Settings.Current.GroupBy = If(MenuGroupByCategory.Checked, GroupBy.Category, GroupBy.None)
         RefreshTaskList()
     End Sub
 
